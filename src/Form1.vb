@@ -77,7 +77,7 @@ Public Class Form1
         End
     End Sub
 
-    Public Sub objOL_NewMail()
+    Public Sub objOL_NewMail() Handles objOL.NewMail
         Dim objExpl As Outlook.Explorers
         Dim objItem As Object
         Dim newSafeMailItem As Object
