@@ -7,6 +7,8 @@
 Public Class Form1
 
     Public WithEvents objOL As Outlook.Application
+    ' The number of inbox items after the last NewMail, so that the next one handles only newer mail.
+    Private inboxCount As Integer
 
     Public Sub New()
         MyBase.New()
@@ -22,6 +24,7 @@ Public Class Form1
 
         'Set the appication object
         objOL = New Outlook.Application
+        inboxCount = objOL.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Count
 
         'initialize the configuration directory
         userAppFolder = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\OAM"
@@ -103,9 +106,9 @@ Public Class Form1
                 'check each mail item
                 newSafeMailItem.Item = objItem
 
-                ' The counter i indexes inbox items, while the bound is the number of open Outlook
-                ' explorer windows.
-                While i <= objExpl.Count
+                ' The counter i indexes inbox items, newest first, up to the number that arrived
+                ' since the last NewMail.
+                While i <= objOL.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Count - inboxCount
 
                     'Create the sender Dir
                     oamRecvFolder = oamFolderRecv & "\" & System.IO.Path.GetFileName(newSafeMailItem.SenderName.ToString())
@@ -139,13 +142,14 @@ Public Class Form1
 
                     'Go to the next mail item
                     i += 1
-                    newSafeMailItem = objOL.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Item(i)
+                    If i <= objOL.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Count - inboxCount Then newSafeMailItem.Item = objOL.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Item(i)
 
                 End While
 
 
             End If
         End If
+        inboxCount = objOL.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Count
     End Sub
 
     Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
@@ -176,6 +180,7 @@ Public Class Form1
 
     Private Sub chkEnableRecv_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkEnableRecv.CheckedChanged
         ' Enable Send management
+        btnApply.Enabled = True
         If (chkEnableRecv.Checked) Then
             txtOAMFolder.Enabled = True
             btnFolderFind.Enabled = True
@@ -202,7 +207,7 @@ Public Class Form1
         PrintLine(1, paramString)
         FileClose(1)
 
-        ' Apply stays disabled until the folder text changes again.
+        ' Apply stays disabled until the folder text or the box changes again.
         btnApply.Enabled = False
 
 

@@ -2,8 +2,9 @@
 ' program calls. The inbox is a folder on disk, named by OUTLOOK_INBOX (else Outlook\Inbox under
 ' LocalApplicationData). Each message is a subfolder holding From.txt (the sender's name),
 ' Body.txt (the plain-text body) and its attachments as its other files. While the Application
-' lives it watches that folder: a message folder moved in becomes item 1, and NewMail is raised on
-' the thread that created the Application.
+' lives it watches that folder: message folders moved in become the first items, newest first, and
+' one NewMail for all that came since the last one is raised on the thread that created the
+' Application.
 Namespace Outlook
 
     Public Enum OlDefaultFolders
@@ -16,9 +17,10 @@ Namespace Outlook
         Private ReadOnly inbox As New MAPIFolder()
         Private ReadOnly context As Threading.SynchronizationContext = Threading.SynchronizationContext.Current
         Private ReadOnly watcher As IO.FileSystemWatcher
+        Private ReadOnly path As String
 
         Public Sub New()
-            Dim path As String = Environment.GetEnvironmentVariable("OUTLOOK_INBOX")
+            path = Environment.GetEnvironmentVariable("OUTLOOK_INBOX")
             If String.IsNullOrEmpty(path) Then path = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Outlook", "Inbox")
             IO.Directory.CreateDirectory(path)
             ' Messages already there count as arrived in the order they were last written.
@@ -31,10 +33,12 @@ Namespace Outlook
         End Sub
 
         Private Sub Arrived(ByVal sender As Object, ByVal e As IO.FileSystemEventArgs)
-            If Not IO.Directory.Exists(e.FullPath) Then Return
             context.Post(Sub(state)
-                             inbox.Items.Messages.Insert(0, e.FullPath)
-                             RaiseEvent NewMail()
+                             Dim added As Boolean = False
+                             For Each message In IO.Directory.GetDirectories(path).OrderBy(Function(d) IO.Directory.GetLastWriteTimeUtc(d))
+                                 If Not inbox.Items.Messages.Contains(message) Then inbox.Items.Messages.Insert(0, message) : added = True
+                             Next
+                             If added Then RaiseEvent NewMail()
                          End Sub, Nothing)
         End Sub
 
@@ -70,8 +74,13 @@ Namespace Outlook
         ' Message folders, the most recently arrived first.
         Friend ReadOnly Messages As New List(Of String)
 
+        Public ReadOnly Property Count As Integer
+            Get
+                Return Messages.Count
+            End Get
+        End Property
+
         Public Function Item(ByVal index As Integer) As MailItem
-            If index > Messages.Count Then Return Nothing
             Return New MailItem(Messages(index - 1))
         End Function
     End Class

@@ -38,18 +38,22 @@ Public Class Form1Tests
         form.btnApply.PerformClick()
     End Sub
 
-    ' Makes a message folder outside the inbox, moves it in and pumps events until NewMail is handled.
-    Private Function Deliver(ByVal name As String, ByVal ParamArray attachments() As String) As String
-        Dim message As String = IO.Path.Combine(temp, name)
-        IO.Directory.CreateDirectory(message)
-        IO.File.WriteAllText(IO.Path.Combine(message, "From.txt"), "Alice Smith")
-        IO.File.WriteAllText(IO.Path.Combine(message, "Body.txt"), "Hello")
-        For Each attachment In attachments
-            IO.File.WriteAllText(IO.Path.Combine(message, attachment), attachment)
-        Next
-        Dim target As String = IO.Path.Combine(temp, "inbox", name)
+    ' Makes message folders outside the inbox, moves them all in and pumps events until NewMail is
+    ' handled. Returns the last message's folder in the inbox.
+    Private Function Deliver(ByVal names() As String, ByVal ParamArray attachments() As String) As String
+        Dim target As String = Nothing
         arrived = False
-        IO.Directory.Move(message, target)
+        For Each name In names
+            Dim message As String = IO.Path.Combine(temp, name)
+            IO.Directory.CreateDirectory(message)
+            IO.File.WriteAllText(IO.Path.Combine(message, "From.txt"), "Alice Smith")
+            IO.File.WriteAllText(IO.Path.Combine(message, "Body.txt"), "Hello")
+            For Each attachment In attachments
+                IO.File.WriteAllText(IO.Path.Combine(message, attachment), attachment)
+            Next
+            target = IO.Path.Combine(temp, "inbox", name)
+            IO.Directory.Move(message, target)
+        Next
         Dim deadline As Date = Now.AddSeconds(10)
         While Not arrived AndAlso Now < deadline
             Application.DoEvents()
@@ -81,6 +85,7 @@ Public Class Form1Tests
         Assert.True(form.txtOAMFolder.Enabled AndAlso form.btnFolderFind.Enabled)
         form.chkEnableRecv.Checked = False
         Assert.False(form.txtOAMFolder.Enabled OrElse form.btnFolderFind.Enabled)
+        Assert.True(form.btnApply.Enabled)
     End Sub
 
     <Fact>
@@ -132,24 +137,31 @@ Public Class Form1Tests
     Public Sub NewMailMovesAttachmentsAndLinksThem()
         LoadForm()
         ApplyFolder()
-        Dim message As String = Deliver("m1", "a.txt", "b.pdf")
+        Dim message As String = Deliver({"m1"}, "a.txt", "b.pdf")
         Dim sender As String = docs & "\InBox\Alice Smith"
         Assert.Equal({"a.txt", "b.pdf"}, FileNames(IO.Path.Combine(docs, "InBox", "Alice Smith")))
-        Assert.Equal("Hello" & vbCrLf & " <file://" & sender & "\a.txt> " & vbCrLf & vbCrLf & " <file://" & sender & "\b.pdf> " & vbCrLf,
-                     IO.File.ReadAllText(IO.Path.Combine(message, "Body.txt")))
+        Dim body As String = "Hello" & vbCrLf & " <file://" & sender & "\a.txt> " & vbCrLf & vbCrLf & " <file://" & sender & "\b.pdf> " & vbCrLf
+        Assert.Equal(body, IO.File.ReadAllText(IO.Path.Combine(message, "Body.txt")))
         Assert.Equal({"Body.txt", "From.txt", "OAM_Summary.txt"}, FileNames(message))
         Assert.Contains("a.txt" & vbCrLf & "b.pdf" & vbCrLf, IO.File.ReadAllText(IO.Path.Combine(message, "OAM_Summary.txt")))
+
+        ' Two messages that come with one NewMail are both handled, and m1 is not handled again.
+        Deliver({"m2", "m3"}, "c.txt")
+        For Each name In {"m2", "m3"}
+            Assert.Equal({"Body.txt", "From.txt", "OAM_Summary.txt"}, FileNames(IO.Path.Combine(temp, "inbox", name)))
+        Next
+        Assert.Equal(body, IO.File.ReadAllText(IO.Path.Combine(message, "Body.txt")))
     End Sub
 
     <Fact>
     Public Sub NewMailLeavesMessageWhenOffOrWithoutAttachments()
         LoadForm()
-        Dim message As String = Deliver("off", "a.txt")
+        Dim message As String = Deliver({"off"}, "a.txt")
         Assert.Equal({"Body.txt", "From.txt", "a.txt"}, FileNames(message))
         Assert.Equal("Hello", IO.File.ReadAllText(IO.Path.Combine(message, "Body.txt")))
 
         ApplyFolder()
-        message = Deliver("plain")
+        message = Deliver({"plain"})
         Assert.Equal({"Body.txt", "From.txt"}, FileNames(message))
         Assert.Equal("Hello", IO.File.ReadAllText(IO.Path.Combine(message, "Body.txt")))
         Assert.False(IO.Directory.Exists(IO.Path.Combine(docs, "InBox", "Alice Smith")))
