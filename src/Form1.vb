@@ -86,7 +86,9 @@ Public Class Form1
         Dim newSafeMailItem As Object
         Dim oamRecvFolder As String
         Dim mailTextStr As String
+        Dim itemCount As Integer
 
+        itemCount = objOL.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Count
         If INBOX Then
 
             'check all inboxes
@@ -108,7 +110,7 @@ Public Class Form1
 
                 ' The counter i indexes inbox items, newest first, up to the number that arrived
                 ' since the last NewMail.
-                While i <= objOL.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Count - inboxCount
+                While i <= itemCount - inboxCount
 
                     'Create the sender Dir
                     oamRecvFolder = oamFolderRecv & "\" & System.IO.Path.GetFileName(newSafeMailItem.SenderName.ToString())
@@ -142,14 +144,14 @@ Public Class Form1
 
                     'Go to the next mail item
                     i += 1
-                    If i <= objOL.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Count - inboxCount Then newSafeMailItem.Item = objOL.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Item(i)
+                    If i <= itemCount - inboxCount Then newSafeMailItem.Item = objOL.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Item(i)
 
                 End While
 
 
             End If
         End If
-        inboxCount = objOL.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Count
+        inboxCount = itemCount
     End Sub
 
     Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click

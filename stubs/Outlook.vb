@@ -23,10 +23,7 @@ Namespace Outlook
             path = Environment.GetEnvironmentVariable("OUTLOOK_INBOX")
             If String.IsNullOrEmpty(path) Then path = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Outlook", "Inbox")
             IO.Directory.CreateDirectory(path)
-            ' Messages already there count as arrived in the order they were last written.
-            For Each message In IO.Directory.GetDirectories(path).OrderByDescending(Function(d) IO.Directory.GetLastWriteTimeUtc(d))
-                inbox.Items.Messages.Add(message)
-            Next
+            AddNew()
             watcher = New IO.FileSystemWatcher(path)
             AddHandler watcher.Created, AddressOf Arrived
             watcher.EnableRaisingEvents = True
@@ -34,13 +31,17 @@ Namespace Outlook
 
         Private Sub Arrived(ByVal sender As Object, ByVal e As IO.FileSystemEventArgs)
             context.Post(Sub(state)
-                             Dim added As Boolean = False
-                             For Each message In IO.Directory.GetDirectories(path).OrderBy(Function(d) IO.Directory.GetLastWriteTimeUtc(d))
-                                 If Not inbox.Items.Messages.Contains(message) Then inbox.Items.Messages.Insert(0, message) : added = True
-                             Next
-                             If added Then RaiseEvent NewMail()
+                             If AddNew() Then RaiseEvent NewMail()
                          End Sub, Nothing)
         End Sub
+
+        ' Puts the folder's messages not yet listed at the front, in the order they were last
+        ' written, and tells whether there were any.
+        Private Function AddNew() As Boolean
+            For Each message In IO.Directory.GetDirectories(path).OrderBy(Function(d) IO.Directory.GetLastWriteTimeUtc(d))
+                If Not inbox.Items.Messages.Contains(message) Then inbox.Items.Messages.Insert(0, message) : AddNew = True
+            Next
+        End Function
 
         Public ReadOnly Property Explorers As New Explorers()
 
