@@ -204,7 +204,7 @@ Public Class Form1
 
         ' The config is two lines, the Boolean as text ("True" or "False") and then the folder,
         ' and LoadParameters reads them back in that order.
-        paramString = CStr(INBOX) & Chr(13) & Chr(10) & oamFolder & Chr(13) & Chr(10)
+        paramString = CStr(INBOX) & vbCrLf & oamFolder & vbCrLf
         FileOpen(1, userAppFolder & "\config_ibx.oam", OpenMode.Output)
         PrintLine(1, paramString)
         FileClose(1)

@@ -21,7 +21,7 @@ Module Module1
 
         With sMail.Attachments
             mailText = sMail.Body.ToString()
-            SummaryText = "The following email attachment files have been moved to the directory" & Chr(13) & Chr(10) & SaveFolder & Chr(13) & Chr(10) & Chr(13) & Chr(10)
+            SummaryText = "The following email attachment files have been moved to the directory" & vbCrLf & SaveFolder & vbCrLf & vbCrLf
             inserted = 0
             ' Each pass handles item 1 and then removes it, so the loop ends when no attachments
             ' remain.
@@ -31,8 +31,8 @@ Module Module1
                 'So far
                 lin = .Item(1).Position + inserted
                 attFileName = System.IO.Path.GetFileName(CStr(.Item(1).FileName))
-                SummaryText = SummaryText & attFileName & Chr(13) & Chr(10)
-                attStr = Chr(13) & Chr(10) & " <file://" & SaveFolder & "\" & attFileName & "> " & Chr(13) & Chr(10)
+                SummaryText = SummaryText & attFileName & vbCrLf
+                attStr = vbCrLf & " <file://" & SaveFolder & "\" & attFileName & "> " & vbCrLf
                 ' Later positions move by every link already inserted: SaveFolder C:\X and a.pdf
                 ' give a 25-character link, so the next attachment at 40 is placed at 65.
                 inserted = inserted + Len(attStr)
