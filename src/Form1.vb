@@ -82,7 +82,6 @@ Public Class Form1
 
     Public Sub objOL_NewMail() Handles objOL.NewMail
         Dim objExpl As Outlook.Explorers
-        Dim objItem As Object
         Dim newSafeMailItem As Object
         Dim oamRecvFolder As String
         Dim mailTextStr As String
@@ -102,11 +101,10 @@ Public Class Form1
                 ' Takes the first inbox item (Outlook collections are 1-based) and wraps it in a
                 ' Redemption SafeMailItem, through which attachments and body are read and
                 ' written.
-                objItem = objOL.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Item(i)
                 newSafeMailItem = New Redemption.SafeMailItem
 
                 'check each mail item
-                newSafeMailItem.Item = objItem
+                newSafeMailItem.Item = objOL.GetNamespace("MAPI").GetDefaultFolder(Outlook.OlDefaultFolders.olFolderInbox).Items.Item(i)
 
                 ' The counter i indexes inbox items, newest first, up to the number that arrived
                 ' since the last NewMail.
@@ -135,7 +133,7 @@ Public Class Form1
 
                         ' Strip_Attachments has already removed every original attachment, so the
                         ' summary is the only attachment on the saved message.
-                        newSafeMailItem.Attachments.Add((userAppFolder & "\OAM_Summary.txt"))
+                        newSafeMailItem.Attachments.Add(userAppFolder & "\OAM_Summary.txt")
 
                         'Update the Body text with the File Locations
                         Call newSafeMailItem.Save()

@@ -30,7 +30,7 @@ Module Module1
                 'This would be the attachment position + the no of Text lines inserted
                 'So far
                 lin = .Item(1).Position + inserted
-                attFileName = System.IO.Path.GetFileName(CStr(.Item(1).FileName))
+                attFileName = System.IO.Path.GetFileName(.Item(1).FileName)
                 SummaryText = SummaryText & attFileName & vbCrLf
                 attStr = vbCrLf & " <file://" & SaveFolder & "\" & attFileName & "> " & vbCrLf
                 ' Later positions move by every link already inserted: SaveFolder C:\X and a.pdf
@@ -41,7 +41,7 @@ Module Module1
                 mailText = mailText.Insert(lin, attStr)
             End While
             sMail.Body = mailText
-            Call CObj(sMail).Save()
+            Call sMail.Save()
         End With
 
     End Sub
